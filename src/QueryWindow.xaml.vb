@@ -85,7 +85,7 @@ Public Class QueryWindow
         Using thisConnection As New System.Data.SqlClient.SqlConnection(_connString)
             Dim command = New SqlClient.SqlCommand("ep_u_query_property_fetch_byofficeid")
             command.Connection = thisConnection
-            command.CommandType = Data.CommandType.StoredProcedure
+            command.CommandType = System.Data.CommandType.StoredProcedure
             command.Parameters.AddWithValue("@OfficeId", officeid)
 
             Dim datatable As New DataTable
