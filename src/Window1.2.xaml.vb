@@ -8,11 +8,6 @@ Imports System.Windows.Media.Imaging
 Partial Public Class Window1
     Inherits System.Windows.Window
 
-    Private WithEvents mnuFullscreen As System.Windows.Controls.MenuItem
-    Private WithEvents gridResize As System.Windows.Controls.Grid
-    Private WithEvents grdFooter As System.Windows.Controls.Grid
-    Private WithEvents imgLogo As System.Windows.Controls.Image
-
     Public Function ep_en_epvid_SAVE(epvid As Integer, userid As Integer, epview As String) As Integer
         '// Stores the current EpViewID for TeldalinLive
 

@@ -14,33 +14,6 @@ Imports System.Data
 Partial Public Class Window1
     Inherits System.Windows.Window
 
-#Region "Declarations"
-
-
-    Private WithEvents mnuAdjust As System.Windows.Controls.MenuItem
-
-    Private WithEvents AniTicker As RollingV2.ticker
-
-    Private WithEvents vbxBedBathRecp As System.Windows.Controls.Viewbox
-
-    Private WithEvents bdrBedBathRecp As System.Windows.Controls.Border
-
-    Private WithEvents sldBedBathRec As System.Windows.Controls.Slider
-
-    Private WithEvents ProgressBar1 As System.Windows.Controls.ProgressBar
-
-    Private WithEvents gsCol1 As System.Windows.Controls.GridSplitter
-
-    Private WithEvents gsCol2 As System.Windows.Controls.GridSplitter
-
-    Private WithEvents gsRows As System.Windows.Controls.GridSplitter
-
-    Private WithEvents vbxStatusFlash As System.Windows.Controls.Viewbox
-
-    Private WithEvents ucStatusFlash As RollingV2.StatusFlash
-
-    Private WithEvents sldStatusFlash As System.Windows.Controls.Slider
-#End Region
 
 #Region "Subs"
     ''' <summary>
@@ -272,10 +245,10 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                         destinationPath = Path.Combine(My.Settings.WorkingDirectory, LogoDestination)
                     End If
                 Else
-                    Dim CustomDir As String = Path.Combine(_InstallDir, "local")
-                    Dim GlobalDir As String = Path.Combine(Path.Combine(_lanPath, _ProgDir), "data\images\custom\")
-                    Dim localLogoPng As String = Path.Combine(_InstallDir, "local\rslogo.png")
-                    Dim localLogoJpg As String = Path.Combine(_InstallDir, "local\rslogo.jpg")
+                    Dim CustomDir As String = Path.Combine(RollConn._InstallDir, "local")
+                    Dim GlobalDir As String = Path.Combine(Path.Combine(RollConn._lanPath, RollConn._ProgDir), "data\images\custom\")
+                    Dim localLogoPng As String = Path.Combine(RollConn._InstallDir, "local\rslogo.png")
+                    Dim localLogoJpg As String = Path.Combine(RollConn._InstallDir, "local\rslogo.jpg")
 
                     Dim res As MessageBoxResult = MessageBoxResult.None
 
@@ -552,7 +525,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                         Dim county As String = getDBString(row("county"))
                         Dim postcode As String = getDBString(row("postcode"))
                         Dim country As String = getDBString((row("country")))
-                        Dim address As String = ""
+                        Dim address As String = formatPropertyAddress(If(My.Settings.AddressHousename, housename, ""), If(My.Settings.AddressHousenumber, housenumber, ""), If(My.Settings.AddressLocality, locality, ""), If(My.Settings.AddressArea, area, ""), If(My.Settings.AddressStreet, street, ""), If(My.Settings.AddressTown, town, ""), If(My.Settings.AddressCounty, county, ""), If(My.Settings.AddressPostcode, postcode, ""))
 
                         p.Address = New Carousel.Address(address, housename, street, locality, area, town, county, postcode, country)
 

@@ -29,7 +29,7 @@ Partial Public Class Window1
 
 #Region "XML     Method"
 
-    Private Sub _bwLoadFromXML_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadFromXML.DoWork
+    Private Sub _bwLoadFromXML_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadFromXML.DoWork, _bwLoadFromAlto.DoWork
 
         Dim existingFiles As New List(Of String)
 
@@ -689,13 +689,13 @@ Partial Public Class Window1
 
     End Sub
 
-    Private Sub _bwLoadFromXML_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles _bwLoadFromXML.ProgressChanged
+    Private Sub _bwLoadFromXML_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles _bwLoadFromXML.ProgressChanged, _bwLoadFromAlto.ProgressChanged
         ' ProgressChanged is raised on the thread that started the worker, so the bar can be
         ' updated directly here.
         ProgressBar1.Value = e.ProgressPercentage
     End Sub
 
-    Private Sub _bwLoadFromXML_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadFromXML.RunWorkerCompleted
+    Private Sub _bwLoadFromXML_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadFromXML.RunWorkerCompleted, _bwLoadFromAlto.RunWorkerCompleted
 
         ' This runs after DoWork has set the field. MoveFirst resets the slideshow position before
         ' the first property is shown.

@@ -456,6 +456,7 @@ Partial Public Class Window1
             ' Details are cleared before the new pictures load, so stale text never appears over
             ' the incoming photo.
             stkInternals.Children.Clear()
+            EndInternalPhotos()
             txbAddress.Text = String.Empty
             txbPrice.Text = String.Empty
             otcBeds.Text = String.Empty
@@ -571,7 +572,8 @@ Partial Public Class Window1
             displaytime = My.Settings.AdvertDisplayTime
         End If
         Me.GetTransEffect(trans, effect, effRect)
-
+        ' NoDetails starts the timer once an image advert's transition has ended.
+        nextPropTimer.Interval = TimeSpan.FromSeconds(displaytime)
 
         ' transtime is a whole number of seconds.
         Dim animation As New DoubleAnimation(0, 1, New Duration(TimeSpan.FromSeconds(transtime)), FillBehavior.HoldEnd)

@@ -112,7 +112,6 @@ Partial Public Class Window1
 
         System.Windows.NameScope.SetNameScope(Me, New System.Windows.NameScope)
 
-        AddHandler Me.MouseDown, AddressOf Window1_MouseDown
         AddHandler nextPropTimer.Tick, AddressOf Me.OnTimer ' event to show the next property
         AddHandler idleResumeTimer.Tick, AddressOf OnResume
 
@@ -130,24 +129,8 @@ Partial Public Class Window1
 
 #Region "Controls"
 
-    Private WithEvents win1 As Window1
-
-
-
-    Friend WithEvents LayoutRoot As Grid
-    Friend WithEvents mnuLoadData As MenuItem
-    Friend WithEvents mnuConfiguration As MenuItem
     Friend WithEvents gridImages As Grid
     Friend WithEvents grdBeds As Grid
-
-    Friend WithEvents otcBeds As TextPath
-    Friend WithEvents otcBaths As TextPath
-    Friend WithEvents otcRecp As TextPath
-    Friend WithEvents grdEPC As Grid
-    Friend WithEvents otcEER As TextPath
-    Friend WithEvents otcEIR As TextPath
-    Private WithEvents txbAddress As TextBlock
-    Private WithEvents txbPrice As TextBlock
 
 
 #End Region  'Done

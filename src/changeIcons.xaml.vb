@@ -11,7 +11,7 @@ Partial Public Class ChangeIcons
         DialogResult = True
     End Sub
 
-    Public Sub SetLogo(img As System.Windows.Controls.Image, filename As String)
+    Public Shared Sub SetLogo(img As System.Windows.Controls.Image, filename As String)
         Dim bmi As New BitmapImage()
         bmi.BeginInit()
         ' OnLoad decodes the whole file at EndInit and releases it, so a later overwrite or delete
@@ -36,16 +36,7 @@ Partial Public Class ChangeIcons
         response = Dlg.ShowDialog()
         If response = Forms.DialogResult.OK Then 'user pressed OK button
             If Dlg.FileName <> "" Then
-                Dim newPathFileName As String
-                newPathFileName = ""
-                ' GlobalProgram above 1 keeps custom icons in WorkingDirectory, exactly 1 in the
-                ' shared custom folder; any other value leaves the path empty and nothing is
-                ' copied.
-                If My.Settings.GlobalProgram > 1 Then
-                    newPathFileName = Path.Combine(My.Settings.WorkingDirectory, imgName)
-                ElseIf My.Settings.GlobalProgram = 1 Then
-                    newPathFileName = Path.Combine(Path.Combine(Path.Combine(RollingV2.RollConn._lanPath, RollingV2.RollConn._ProgDir), "data\images\custom\"), imgName)
-                End If
+                Dim newPathFileName As String = CustomIconPath(imgName)
                 If newPathFileName <> "" Then
                     ' Overwrite is allowed because each icon has one fixed file name, so changing
                     ' it again replaces the previous custom image.
@@ -58,13 +49,7 @@ Partial Public Class ChangeIcons
     End Sub
 
     Public Sub DeleteLogo(img As System.Windows.Controls.Image, imgName As String, old As String)
-        Dim newPathFileName As String
-        newPathFileName = ""
-        If My.Settings.GlobalProgram > 1 Then
-            newPathFileName = Path.Combine(My.Settings.WorkingDirectory, imgName)
-        ElseIf My.Settings.GlobalProgram = 1 Then
-            newPathFileName = Path.Combine(Path.Combine(Path.Combine(RollingV2.RollConn._lanPath, RollingV2.RollConn._ProgDir), "data\images\custom\"), imgName)
-        End If
+        Dim newPathFileName As String = CustomIconPath(imgName)
         If newPathFileName <> "" Then
             ' A failed delete is only reported; the default image is still shown afterwards.
             Try
@@ -116,47 +101,38 @@ Partial Public Class ChangeIcons
 
     ''' <summary>
     ''' File names here must match those passed to SelectLogo and DeleteLogo, or custom icons will
-    ''' not be found.
+    ''' not be found. A Delete button is enabled only when its custom file exists.
     ''' </summary>
     Public Sub SetCustomIcons()
-        Dim newPathFileNameBeds, newPathFileNameBaths, newPathFileNameRecps As String
-        newPathFileNameBeds = ""
-        newPathFileNameBaths = ""
-        newPathFileNameRecps = ""
-        Dim BedsName As String = "rsBeds.png"
-        Dim BathsName As String = "rsBaths.png"
-        Dim RecpsName As String = "rsRecps.png"
-        If My.Settings.GlobalProgram > 1 Then
-            newPathFileNameBeds = Path.Combine(My.Settings.WorkingDirectory, BedsName)
-            newPathFileNameBaths = Path.Combine(My.Settings.WorkingDirectory, BathsName)
-            newPathFileNameRecps = Path.Combine(My.Settings.WorkingDirectory, RecpsName)
-        ElseIf My.Settings.GlobalProgram = 1 Then
-            Dim cDir As String = Path.Combine(Path.Combine(RollConn._lanPath, RollConn._ProgDir), "data\images\custom\")
-            newPathFileNameBeds = Path.Combine(cDir, BedsName)
-            newPathFileNameBaths = Path.Combine(cDir, BathsName)
-            newPathFileNameRecps = Path.Combine(cDir, RecpsName)
-        End If
-        ' A Delete button is enabled only when its custom file exists.
-        If newPathFileNameBeds <> "" Then
-            If File.Exists(newPathFileNameBeds) Then
-                SetLogo(imgBeds, newPathFileNameBeds)
-                btnBedsDelete.IsEnabled = True
-            End If
-        End If
-        If newPathFileNameBaths <> "" Then
-            If File.Exists(newPathFileNameBaths) Then
-                SetLogo(imgBaths, newPathFileNameBaths)
-                btnBathDelete.IsEnabled = True
-            End If
-        End If
-        If newPathFileNameRecps <> "" Then
-            If File.Exists(newPathFileNameRecps) Then
-                SetLogo(imgRecp, newPathFileNameRecps)
-                btnRecpDelete.IsEnabled = True
-            End If
-        End If
-
-
+        If SetCustomIcon(imgBeds, "rsBeds.png") Then btnBedsDelete.IsEnabled = True
+        If SetCustomIcon(imgBaths, "rsBaths.png") Then btnBathDelete.IsEnabled = True
+        If SetCustomIcon(imgRecp, "rsRecps.png") Then btnRecpDelete.IsEnabled = True
     End Sub
+
+    ''' <summary>
+    ''' Where the custom icon imgName is kept. GlobalProgram above 1 keeps custom icons in
+    ''' WorkingDirectory, exactly 1 in the shared custom folder; any other value gives an empty
+    ''' path, and nothing is copied, deleted or shown.
+    ''' </summary>
+    Public Shared Function CustomIconPath(imgName As String) As String
+        If My.Settings.GlobalProgram > 1 Then
+            Return Path.Combine(My.Settings.WorkingDirectory, imgName)
+        ElseIf My.Settings.GlobalProgram = 1 Then
+            Return Path.Combine(Path.Combine(Path.Combine(RollConn._lanPath, RollConn._ProgDir), "data\images\custom\"), imgName)
+        End If
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Shows the custom icon imgName in img when its file exists, and says whether it did.
+    ''' </summary>
+    Public Shared Function SetCustomIcon(img As System.Windows.Controls.Image, imgName As String) As Boolean
+        Dim fileName As String = CustomIconPath(imgName)
+        If fileName <> "" AndAlso File.Exists(fileName) Then
+            SetLogo(img, fileName)
+            Return True
+        End If
+        Return False
+    End Function
 
 End Class
