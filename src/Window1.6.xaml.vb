@@ -33,7 +33,7 @@ Partial Public Class Window1
         ' text, as with POA.
         Dim price As String = p.Price.Formatted
         If Not My.Settings.PriceQualifier AndAlso p.Price.Qualifier <> "" AndAlso Trim(price) <> Trim(p.Price.Qualifier) Then
-            price = Trim(price.Replace(p.Price.Qualifier, ""))
+            price = Trim(Replace(price, p.Price.Qualifier, ""))
         End If
         txbPrice.Text = price
 
