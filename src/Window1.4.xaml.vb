@@ -697,8 +697,10 @@ Partial Public Class Window1
 
     Private Sub _bwLoadFromXML_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadFromXML.RunWorkerCompleted, _bwLoadFromAlto.RunWorkerCompleted
 
-        ' This runs after DoWork has set the field. MoveFirst resets the slideshow position before
-        ' the first property is shown.
+        ' This runs after DoWork has set the field. The order follows RandomSequence, as for a
+        ' database load, and MoveFirst resets the slideshow position before the first property is
+        ' shown.
+        _propertySlideShow.Random = My.Settings.RandomSequence
         _propertySlideShow.MoveFirst()
 
         If _propertySlideShow.Properties IsNot Nothing Then
