@@ -182,6 +182,15 @@ Partial Public Class Window1
 
             Dim imgsrc As ImageSource
             imgsrc = Me.resizeanypic(intImage, CInt(imgWidth), CInt(imgHeight), True, False, False)
+            Dim imgsrcL As ImageSource
+            imgsrcL = Me.resizeanypic(intImage, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
+
+            ' Once the show has moved on, nothing more of this property is added.
+            If CType(sender, BackgroundWorker).CancellationPending Then
+                e.Cancel = True
+                Exit For
+            End If
+
             ' An image that cannot be frozen is dropped, because only frozen images can be handed
             ' from this worker thread to the UI thread.
             If imgsrc IsNot Nothing AndAlso imgsrc.CanFreeze Then
@@ -189,8 +198,6 @@ Partial Public Class Window1
                 listInternalsSmall.Add(imgsrc)
             End If
 
-            Dim imgsrcL As ImageSource
-            imgsrcL = Me.resizeanypic(intImage, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
             If imgsrcL IsNot Nothing AndAlso imgsrcL.CanFreeze Then
                 imgsrcL.Freeze()
                 listInternalsLarge.Add(imgsrcL)
@@ -203,6 +210,8 @@ Partial Public Class Window1
     End Sub
 
     Private Sub _bwLoadInternals_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadInternals.RunWorkerCompleted
+        ' A load that ChangeProperty cancelled belongs to a property no longer on show.
+        If CType(sender, BackgroundWorker).CancellationPending Then Exit Sub
         AddImages(True)
     End Sub
     Private Sub _bwLoadFloorplans_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadFloorplans.DoWork
@@ -225,13 +234,19 @@ Partial Public Class Window1
 
             Dim imgsrc As ImageSource
             imgsrc = Me.resizeanypic(intImage, CInt(imgWidth), CInt(imgHeight), False, False, False)
+            Dim imgsrcL As ImageSource
+            imgsrcL = Me.resizeanypic(intImage, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
+
+            If CType(sender, BackgroundWorker).CancellationPending Then
+                e.Cancel = True
+                Exit For
+            End If
+
             If imgsrc IsNot Nothing Then
                 imgsrc.Freeze()
                 listInternalsSmall.Add(imgsrc)
             End If
 
-            Dim imgsrcL As ImageSource
-            imgsrcL = Me.resizeanypic(intImage, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
             If imgsrcL IsNot Nothing Then
                 imgsrcL.Freeze()
                 listInternalsLarge.Add(imgsrcL)
@@ -246,6 +261,7 @@ Partial Public Class Window1
     End Sub
 
     Private Sub _bwLoadFloorplans_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadFloorplans.RunWorkerCompleted
+        If CType(sender, BackgroundWorker).CancellationPending Then Exit Sub
 
         ' Update UI with loaded picture.
         AddImages(False)

@@ -47,14 +47,17 @@ Partial Public Class Window1
         ucStatusFlash.statusText = p.StatusFlash
         If p.StatusFlash <> "" Then ucStatusFlash.Visibility = Visibility.Visible
 
+        listInternalsSmall.Clear()
+        listInternalsLarge.Clear()
+        listInternalsCaptions.Clear()
         If My.Settings.InternalPhotoShow AndAlso p.Files.Photos.Count > 0 Then
-            listInternalsSmall.Clear()
-            listInternalsLarge.Clear()
-            listInternalsCaptions.Clear()
             Me._bwLoadInternals = New System.ComponentModel.BackgroundWorker()
             Me._bwLoadInternals.WorkerReportsProgress = True
             Me._bwLoadInternals.WorkerSupportsCancellation = True
             Me._bwLoadInternals.RunWorkerAsync()
+        Else
+            ' With no internal photos to load first, the floorplans start at once.
+            LoadFloorplans()
         End If
 
         nextPropTimer.Interval = TimeSpan.FromSeconds(My.Settings.PropertyDisplayTime)
@@ -101,6 +104,9 @@ Partial Public Class Window1
     Private Sub AddImages(internals As Boolean)
         For i As Integer = stkInternals.Children.Count To listInternalsSmall.Count - 1
             Dim thumb As New InternalPhoto
+            ' At its image's width the thumbnail keeps the size its worker made it; the column
+            ' would otherwise stretch it to the window's width.
+            thumb.Width = listInternalsSmall(i).Width
             thumb.imageSource = listInternalsSmall(i)
             thumb.imageCaption = listInternalsCaptions(i)
             stkInternals.Children.Add(thumb)
@@ -113,12 +119,19 @@ Partial Public Class Window1
                 intPhotoTimer.Interval = TimeSpan.FromSeconds(My.Settings.InternalPhotoTransTime + My.Settings.InternalPhotoDisplayTime)
                 intPhotoTimer.Start()
             End If
-            If My.Settings.FloorplanShow AndAlso _propertySlideShow.CurrentProperty.Files.Floorplans.Count > 0 Then
-                Me._bwLoadFloorplans = New System.ComponentModel.BackgroundWorker()
-                Me._bwLoadFloorplans.WorkerReportsProgress = True
-                Me._bwLoadFloorplans.WorkerSupportsCancellation = True
-                Me._bwLoadFloorplans.RunWorkerAsync()
-            End If
+            LoadFloorplans()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Starts loading the current property's floorplans, when FloorplanShow is on and it has any.
+    ''' </summary>
+    Private Sub LoadFloorplans()
+        If My.Settings.FloorplanShow AndAlso _propertySlideShow.CurrentProperty.Files.Floorplans.Count > 0 Then
+            Me._bwLoadFloorplans = New System.ComponentModel.BackgroundWorker()
+            Me._bwLoadFloorplans.WorkerReportsProgress = True
+            Me._bwLoadFloorplans.WorkerSupportsCancellation = True
+            Me._bwLoadFloorplans.RunWorkerAsync()
         End If
     End Sub
 
