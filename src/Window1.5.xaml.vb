@@ -356,9 +356,10 @@ Partial Public Class Window1
 
     ''' <summary>
     ''' increment 1 moves forward, -1 moves back, and 0 restarts, resetting _stop and the counters.
-    ''' _propertySlideShow must already be set, or the Properties check below throws.
+    ''' Until there is a slideshow to show, or a loaded one to swap in below, it does nothing.
     ''' </summary>
     Private Sub ChangeProperty(increment As Integer)
+        If If(_dataLoaded, Me._tempPropertySlideShow, Me._propertySlideShow) Is Nothing Then Exit Sub
         Dim _dataChanged As Boolean = False
         ' DateDiff with DateInterval.Minute counts minute boundaries crossed, not elapsed time, so
         ' a refresh can come up to a minute early.
