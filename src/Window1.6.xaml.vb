@@ -20,11 +20,16 @@ Partial Public Class Window1
 #Region "Details"
 
     ''' <summary>
-    ''' Fills in what ChangeProperty cleared, once the current property's photo is on screen, then
-    ''' starts the internal photos and the timer that moves the show on.
+    ''' Once the current property's photo is on screen, starts the timer that moves the show on,
+    ''' fills in what ChangeProperty cleared and starts the internal photos and floorplans.
     ''' </summary>
     Private Sub PopulateDetails()
         Dim p As PropertyRecord = _propertySlideShow.CurrentProperty
+        nextPropTimer.Interval = TimeSpan.FromSeconds(My.Settings.PropertyDisplayTime)
+        nextPropTimer.Start()
+        ' After an empty reload there is nothing to fill in; the timer goes on checking for new
+        ' data.
+        If p Is Nothing Then Exit Sub
         ' On a restart no transition has made the photo visible yet.
         CurrentImage.Visibility = Visibility.Visible
 
@@ -59,9 +64,6 @@ Partial Public Class Window1
             ' With no internal photos to load first, the floorplans start at once.
             LoadFloorplans()
         End If
-
-        nextPropTimer.Interval = TimeSpan.FromSeconds(My.Settings.PropertyDisplayTime)
-        nextPropTimer.Start()
     End Sub
 
     ''' <summary>
