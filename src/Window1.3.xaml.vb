@@ -184,7 +184,6 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
         _propertyCount = 0
         _advertNumber = 0
         _currentIndex = 0
-        _stop = True
 
         ' A GlobalProgram above 1 loads from the XML feed. A value of 1 or less asks for a
         ' database query instead.
@@ -193,6 +192,9 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
         Else
             selectQuery()
         End If
+        ' The show stops only while a load runs; its ChangeProperty(0) clears _stop. A cancelled
+        ' query or a missing file starts none, and the show carries on.
+        _stop = (_bwLoadFromXML IsNot Nothing AndAlso _bwLoadFromXML.IsBusy) OrElse (_bwLoadFromDataBase IsNot Nothing AndAlso _bwLoadFromDataBase.IsBusy)
 
     End Sub
 
