@@ -211,7 +211,7 @@ Partial Public Class Window1
 
     Private Sub _bwLoadInternals_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadInternals.RunWorkerCompleted
         ' A load that ChangeProperty cancelled belongs to a property no longer on show.
-        If CType(sender, BackgroundWorker).CancellationPending Then Exit Sub
+        If e.Cancelled Then Exit Sub
         AddImages(True)
     End Sub
     Private Sub _bwLoadFloorplans_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadFloorplans.DoWork
@@ -261,7 +261,7 @@ Partial Public Class Window1
     End Sub
 
     Private Sub _bwLoadFloorplans_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadFloorplans.RunWorkerCompleted
-        If CType(sender, BackgroundWorker).CancellationPending Then Exit Sub
+        If e.Cancelled Then Exit Sub
 
         ' Update UI with loaded picture.
         AddImages(False)
