@@ -855,6 +855,24 @@ Partial Friend NotInheritable Class MySettings
             Me("FadeMain") = value
         End Set
     End Property
+
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.DefaultSettingValueAttribute("asp")> _
+    Public ReadOnly Property WanSqlUser() As String
+        Get
+            Return CType(Me("WanSqlUser"), String)
+        End Get
+    End Property
+
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.DefaultSettingValueAttribute("<password>")> _
+    Public ReadOnly Property WanSqlPassword() As String
+        Get
+            Return CType(Me("WanSqlPassword"), String)
+        End Get
+    End Property
 End Class
 
 Namespace My

@@ -22,6 +22,7 @@ Public Class RollConn
     ''' Builds the WAN connection string from the registry and three ini files. E_WS.ini gives
     ''' LANPATH, E_LAN.ini gives OFFICEID and BRANDID, and E_WAN.ini gives WANSQL, WANPATH and
     ''' WANDB. The result is empty when no WANSQL is found, unless _BrandedOffice is already set.
+    ''' The login is the WanSqlUser and WanSqlPassword settings.
     ''' </summary>
     Shared Function getConnstring() As String
         'read registry entry Live.
@@ -74,6 +75,7 @@ Public Class RollConn
                     _lanPath = servIniFullPath
                 End If
             Loop
+            inifile.Close()
         Else
             MsgBox("Missing local " & localser & " folder / ini file", MsgBoxStyle.Information)
         End If
@@ -96,6 +98,7 @@ Public Class RollConn
                     _BrandedId = Right(sline, sline.Length - 8)
                 End If
             Loop
+            inifile.Close()
         End If
         ' This catalog is used when E_WAN.ini has no WANDB line.
         Dim wandb = "encorepro"
@@ -116,19 +119,20 @@ Public Class RollConn
                         wandb = Right(sline, sline.Length - 6)
                     End If
                 Loop
+                inifile.Close()
             Else
                 MsgBox("Cannot access lan server, check ini paths and connection", MsgBoxStyle.Information)
             End If
         End If
         Dim program = "EncoreService"
         If wansql <> "" Then
-            connstring = String.Format("Application Name={0};Data Source={1};User ID=asp;Password=<password>;Initial Catalog={2}", program, wansql, wandb)
+            connstring = String.Format("Application Name={0};Data Source={1};User ID={3};Password={4};Initial Catalog={2}", program, wansql, wandb, My.Settings.WanSqlUser, My.Settings.WanSqlPassword)
         End If
         ' With a known office, the Application Name gets a suffix, so office 12 gives
         ' EncoreService-12.
         If _BrandedOffice > 0 Then
             program = String.Format("{0}-{1}", program, _BrandedOffice)
-            connstring = String.Format("Application Name={0};Data Source={1};User ID=asp;Password=<password>;Initial Catalog={2}", program, wansql, wandb)
+            connstring = String.Format("Application Name={0};Data Source={1};User ID={3};Password={4};Initial Catalog={2}", program, wansql, wandb, My.Settings.WanSqlUser, My.Settings.WanSqlPassword)
         ElseIf _BrandedId <> "" Then
             ' A malformed BRANDID or a failed lookup is ignored. _BrandedOffice then stays 0 and
             ' the string without a suffix is returned.
