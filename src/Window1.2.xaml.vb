@@ -196,9 +196,9 @@ Partial Public Class Window1
                 Dim refimage As Bitmap = Nothing
                 Dim _currentpadx As Integer = 0
                 Dim _currentpady As Integer = 0
-                ' A metafile is drawn onto a bitmap cleared to white, so the scaling below always
-                ' works on a raster image of the same size.
-                If Path.GetExtension(sourcefile) = ".wmf" Then
+                ' A metafile (.wmf or .emf, in any case) is drawn onto a bitmap cleared to white, so
+                ' the scaling below always works on a raster image of the same size.
+                If {".wmf", ".emf"}.Contains(Path.GetExtension(sourcefile).ToLower) Then
                     'load image
                     Dim newImage As Image = Image.FromFile(sourcefile, True)
 
@@ -211,6 +211,8 @@ Partial Public Class Window1
                     'wipe out the bitmap and paint the stored image
                     newGraphics.Clear(System.Drawing.Color.White)
                     newGraphics.DrawImage(newImage, 0, 0, newImage.Width, newImage.Height)
+                    newGraphics.Dispose()
+                    newImage.Dispose()
                     'return new bitmap 
                     refimage = newBitmap
                 Else
@@ -306,9 +308,9 @@ Partial Public Class Window1
                     g.Clear(System.Drawing.Color.FromArgb(bgColour.A, bgColour.R, bgColour.G, bgColour.B))
                 End If
                 g.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
-                If pad Then
-                    ' The image is centred. For example, 600x450 drawn in an 800x600 box lands at
-                    ' (100, 75).
+                If _currentpadx > 0 Then
+                    ' Pad and fit keep the drawn size, and the image is centred. For example,
+                    ' 600x450 drawn in an 800x600 box lands at (100, 75).
                     Dim workcent As Rectangle = New Rectangle(CInt((width - _currentpadx) / 2), CInt((height - _currentpady) / 2), _currentpadx, _currentpady)
                     Dim sourcecent As Rectangle = New Rectangle(0, 0, refimage.Width, refimage.Height)
                     g.DrawImage(refimage, workcent, sourcecent, GraphicsUnit.Pixel)
@@ -332,6 +334,10 @@ Partial Public Class Window1
                 ' The result is encoded as JPEG, so any transparency is lost. A fresh stream is
                 ' built from the bytes for WPF.
                 croppedimage.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
+                ' Disposing the source releases the file, so it can be replaced while the show runs.
+                refimage.Dispose()
+                thumbImage.Dispose()
+                croppedimage.Dispose()
                 Dim bmi As New System.Windows.Media.Imaging.BitmapImage
                 bmi.BeginInit()
                 bmi.StreamSource = New MemoryStream(ms.ToArray)
@@ -527,6 +533,7 @@ Partial Public Class Window1
         If My.Settings.GlobalProgram = 0 And _program = 0 Then
             MsgBox("Program not set - Please start from within suite")
             Me.Close()
+            Exit Sub
         End If
 
         ' Only program 1 gets a connection string. Every other program leaves _connString empty,
