@@ -139,14 +139,14 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
             Try
                 _epvid = createPropertyListDynamic(quickGroup)
             Catch ex As Exception
-
+                LogMessage("Error at LoadQuery: " & ex.Message)
             End Try
 
-            ' A failed or zero result waits one second on the calling thread and then tries again,
-            ' with no retry limit.
+            ' A failed or zero result loads nothing. The idle timer tries again later, through
+            ' ChangeProperty's refresh, and the window stays free meanwhile.
             If _epvid = 0 Then
-                System.Threading.Thread.Sleep(1000)
-                LoadQuery(quickGroup)
+                idleResumeTimer.Start()
+                Exit Sub
             End If
         End If
 
