@@ -31,9 +31,10 @@ Partial Public Class Window1
     ''' PreviousProperty's photo is the outgoing image.
     ''' </summary>
     Private Sub _bwLoadPictures_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadPictures.DoWork
-        ' Run some code.
-        Me._imgsrcCurrent = Nothing
-        Me._imgsrcOld = Nothing
+        ' Run some code. The pictures are this worker's own, returned in e.Result, so a worker that
+        ' ChangeProperty replaced while it ran cannot change the next one's.
+        Dim imgsrcCurrent As ImageSource = Nothing
+        Dim imgsrcOld As ImageSource = Nothing
 
         Dim MainWidth As Double = LayoutRoot.ActualWidth
         Dim MainHeight As Double = LayoutRoot.ActualHeight
@@ -43,38 +44,41 @@ Partial Public Class Window1
 
         If _propertySlideShow.CurrentProperty IsNot Nothing Then
             If pair.Key > 0 Then
-                _imgsrcCurrent = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
-                _imgsrcOld = pair.Value
+                imgsrcCurrent = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
+                imgsrcOld = pair.Value
 
             ElseIf pair.Key < 0 Then
-                _imgsrcCurrent = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
-                _imgsrcOld = Me.resizeanypic(Me._propertySlideShow.NextProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), True, False, False)
+                imgsrcCurrent = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
+                imgsrcOld = Me.resizeanypic(Me._propertySlideShow.NextProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
             Else
-                _imgsrcCurrent = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
-                _imgsrcOld = Me.resizeanypic(Me._propertySlideShow.PreviousProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
+                imgsrcCurrent = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
+                imgsrcOld = Me.resizeanypic(Me._propertySlideShow.PreviousProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
             End If
 
         End If
 
         ' Return value.
-        e.Result = pair.Key
+        e.Result = Tuple.Create(pair.Key, imgsrcCurrent, imgsrcOld)
 
     End Sub
     Private Sub _bwLoadPictures_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadPictures.RunWorkerCompleted
         ' Done running, show results.
 
         If _stop = False Then
-            If _imgsrcCurrent IsNot Nothing AndAlso _imgsrcCurrent.CanFreeze Then _imgsrcCurrent.Freeze()
-            If _imgsrcOld IsNot Nothing AndAlso _imgsrcOld.CanFreeze Then _imgsrcOld.Freeze()
+            Dim pictures = CType(e.Result, Tuple(Of Integer, ImageSource, ImageSource))
+            Dim imgsrcCurrent As ImageSource = pictures.Item2
+            Dim imgsrcOld As ImageSource = pictures.Item3
+            If imgsrcCurrent IsNot Nothing AndAlso imgsrcCurrent.CanFreeze Then imgsrcCurrent.Freeze()
+            If imgsrcOld IsNot Nothing AndAlso imgsrcOld.CanFreeze Then imgsrcOld.Freeze()
 
-            CurrentImage.Source = _imgsrcCurrent
-            OldImage.Source = _imgsrcOld
+            CurrentImage.Source = imgsrcCurrent
+            OldImage.Source = imgsrcOld
             If My.Settings.RSSFeedEnabled Then AniTicker.Visibility = System.Windows.Visibility.Visible
             grdFooter.Visibility = System.Windows.Visibility.Visible
             Try
                 ' A restart shows details at once with no transition, because there is no earlier
                 ' picture on screen.
-                If e.Result = 0 Then
+                If pictures.Item1 = 0 Then
                     PopulateDetails()
                 Else
                     ApplyPropertyTransitionEffect()
@@ -89,9 +93,10 @@ Partial Public Class Window1
 
     End Sub
     Private Sub _bwLoadAdvert_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadAdvert.DoWork
-        ' Run some code.
-        Me._imgsrcCurrent = Nothing
-        Me._imgsrcOld = Nothing
+        ' Run some code. As for a listing, the advert is returned in e.Result.
+        Dim imgsrcCurrent As ImageSource = Nothing
+        Dim imgsrcOld As ImageSource = Nothing
+        Dim advertVideoPath As String = String.Empty
 
         Dim MainWidth As Double = LayoutRoot.ActualWidth
         Dim MainHeight As Double = LayoutRoot.ActualHeight
@@ -106,44 +111,46 @@ Partial Public Class Window1
         Dim advpath As String = Me.getAdvertPath(arrFiles(_advertNumber), abort)
 
         ' The advert is used only when abort is still True after getAdvertPath and the path is
-        ' non-empty. Otherwise _imgsrcCurrent stays Nothing.
+        ' non-empty. Otherwise imgsrcCurrent stays Nothing.
         If abort And advpath <> "" Then
             ' Removing every "e" lets ".jpeg" and ".jpg" both match: ".JPEG" becomes ".jpeg", then
             ' ".jpg". Any other extension is treated as a video path.
             If Path.GetExtension(advpath).ToLower.Replace("e", "") = ".jpg" Then
-                _imgsrcCurrent = Me.resizeanypic(advpath, CInt(MainWidth), CInt(MainHeight), advImageCrop, Not advImageCrop, Not advImageCrop)
-                _advertVideoPath = String.Empty
+                imgsrcCurrent = Me.resizeanypic(advpath, CInt(MainWidth), CInt(MainHeight), advImageCrop, Not advImageCrop, Not advImageCrop)
+                advertVideoPath = String.Empty
             Else
-                _imgsrcCurrent = Nothing
-                _advertVideoPath = advpath
+                imgsrcCurrent = Nothing
+                advertVideoPath = advpath
             End If
         End If
 
         ' The outgoing image is the current listing's photo, so the effect runs from the listing
         ' into the advert.
-        _imgsrcOld = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
-
+        imgsrcOld = Me.resizeanypic(Me._propertySlideShow.CurrentProperty.MainPhotoPath, CInt(MainWidth), CInt(MainHeight), propImageCrop, Not propImageCrop, False)
+        e.Result = Tuple.Create(imgsrcCurrent, imgsrcOld, advertVideoPath)
 
     End Sub
     Private Sub _bwLoadAdvert_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadAdvert.RunWorkerCompleted
         ' Done running, show results.
 
         If _stop = False Then
-
-            If _imgsrcCurrent IsNot Nothing AndAlso _imgsrcCurrent.CanFreeze Then _imgsrcCurrent.Freeze()
-            If _imgsrcOld IsNot Nothing AndAlso _imgsrcOld.CanFreeze Then _imgsrcOld.Freeze()
+            Dim advert = CType(e.Result, Tuple(Of ImageSource, ImageSource, String))
+            Dim imgsrcCurrent As ImageSource = advert.Item1
+            Dim imgsrcOld As ImageSource = advert.Item2
+            If imgsrcCurrent IsNot Nothing AndAlso imgsrcCurrent.CanFreeze Then imgsrcCurrent.Freeze()
+            If imgsrcOld IsNot Nothing AndAlso imgsrcOld.CanFreeze Then imgsrcOld.Freeze()
 
             ' A video is shown only when there is a path and no image; otherwise the image branch
             ' also clears any earlier video source.
-            If _advertVideoPath <> String.Empty AndAlso _imgsrcCurrent Is Nothing Then
-                CurrentVideo.Source = New System.Uri(_advertVideoPath)
-                OldImage.Source = _imgsrcOld
+            If advert.Item3 <> String.Empty AndAlso imgsrcCurrent Is Nothing Then
+                CurrentVideo.Source = New System.Uri(advert.Item3)
+                OldImage.Source = imgsrcOld
                 CurrentImage.Visibility = System.Windows.Visibility.Hidden
                 CurrentVideo.Visibility = System.Windows.Visibility.Visible
             Else
                 CurrentVideo.Source = Nothing
-                CurrentImage.Source = _imgsrcCurrent
-                OldImage.Source = _imgsrcOld
+                CurrentImage.Source = imgsrcCurrent
+                OldImage.Source = imgsrcOld
             End If
 
             ' Advances the rotation only after an advert has actually been shown.
@@ -435,12 +442,13 @@ Partial Public Class Window1
                             End Try
 
                             If newepvid > 0 Then
+                                ' The new id is taken only once the view is saved under it.
                                 Try
                                     ep_en_epvid_SAVE(newepvid, 0, _cachedEpViewText)
+                                    _epvid = newepvid
                                 Catch ex As Exception
                                     'nvm
                                 End Try
-                                _epvid = newepvid
                             End If
                         End If
                         ' The query is reloaded only when a positive view id exists.
@@ -554,6 +562,10 @@ Partial Public Class Window1
         ' OldImage.
         If CurrentVideo.Visibility = System.Windows.Visibility.Visible Then
             visualbrush = New VisualBrush(CurrentVideo)
+            ' The listing comes out from under the video, which the brush still draws, as it
+            ' draws the hidden OldImage, so the transition is seen.
+            CurrentImage.Visibility = System.Windows.Visibility.Visible
+            CurrentVideo.Visibility = System.Windows.Visibility.Hidden
         Else
             visualbrush = New VisualBrush(OldImage)
         End If
