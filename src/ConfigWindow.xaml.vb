@@ -163,6 +163,7 @@ Public Class ConfigWindow
         radTransRandom.IsChecked = My.Settings.PropertyTransitionRandom
         radTransSame.IsChecked = Not My.Settings.PropertyTransitionRandom
         cmbTransition.SelectedIndex = My.Settings.PropertyTransition
+        SetSameRandom()
         sldImageDisplay.Value = My.Settings.PropertyDisplayTime
         sldTransSpeed.Value = My.Settings.PropertyTransitionTime
 
@@ -184,6 +185,7 @@ Public Class ConfigWindow
         cmbAdvertTransition.SelectedIndex = My.Settings.AdvertTransition
         sldAdvertSpeed.Value = My.Settings.AdvertTransitionTime
         sldAdvertDisplay.Value = My.Settings.AdvertDisplayTime
+        ShowHideAdvertTrans()
 
 
         'get adverts

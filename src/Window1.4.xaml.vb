@@ -290,8 +290,16 @@ Partial Public Class Window1
                                         Decimal.TryParse(_property.Element("rentFrom").Value, rentfrom)
                                     End If
 
+                                    ' The frequency code reads as in a residential letting.
                                     If _property.Element("rentFrequency") IsNot Nothing Then
-                                        rentFrequency = CStr(_property.Element("rentFrequency"))
+                                        Select Case _property.Element("rentFrequency").Value
+                                            Case "1"
+                                                rentFrequency = "PCM"
+                                            Case "2"
+                                                rentFrequency = "PW"
+                                            Case "3"
+                                                rentFrequency = "PA"
+                                        End Select
                                     End If
 
                                     ' When both forSale and toLet are set, the sale price wins. If
@@ -549,7 +557,7 @@ Partial Public Class Window1
                                             End If
                                             If IO.File.Exists(fullLocalFilePath) Then
                                                 existingFiles.Add(fullLocalFilePath)
-                                                pr.Files.addFloorplan(New rsFile(fileCount, fullLocalFilePath, String.Empty))
+                                                pr.Files.addFloorplan(New rsFile(fpCount + 1, fullLocalFilePath, String.Empty))
                                                 fpCount += 1
                                             End If
                                         End If

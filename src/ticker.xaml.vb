@@ -141,10 +141,11 @@ Public Class ticker
 
         Try
             Dim _rssDoc As XmlDocument = New XmlDocument()
-            Dim _xmlText As XmlTextReader = New XmlTextReader(Me.feedURL)
-            _xmlText.DtdProcessing = DtdProcessing.Ignore
-            _xmlText.Read()
-            _rssDoc.Load(_xmlText)
+            Using _xmlText As XmlTextReader = New XmlTextReader(Me.feedURL)
+                _xmlText.DtdProcessing = DtdProcessing.Ignore
+                _xmlText.Read()
+                _rssDoc.Load(_xmlText)
+            End Using
             Dim FeedTitle As String = ""
             Dim t As XmlNode = _rssDoc.SelectSingleNode("rss/channel/title")
             If (t IsNot Nothing) Then
