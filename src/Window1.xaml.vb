@@ -64,11 +64,7 @@ Partial Public Class Window1
     Private WithEvents _bwLoadAdvert As BackgroundWorker
 
 
-    Dim _imgsrcCurrent As ImageSource = Nothing
-    Dim _imgsrcOld As ImageSource = Nothing
-
     'Variables
-    Dim _advertVideoPath As String = Nothing
     Private _queryDate As DateTime
     Private _xmlwritetime As DateTime
 
