@@ -17,11 +17,6 @@ Imports System.Windows.Threading
 Partial Public Class Window1
     Inherits System.Windows.Window
 
-#Region "Instance Variables"
-
-
-#End Region
-
 #Region "Backgroundworker code"
 
     ''' <summary>

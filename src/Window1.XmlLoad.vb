@@ -27,7 +27,7 @@ Partial Public Class Window1
 
 
 
-#Region "XML     Method"
+#Region "XML Method"
 
     Private Sub _bwLoadFromXML_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _bwLoadFromXML.DoWork, _bwLoadFromAlto.DoWork
 
@@ -52,7 +52,6 @@ Partial Public Class Window1
                 ' ReportProgress requires the worker's WorkerReportsProgress to be True, otherwise
                 ' it throws. Values 1 and 2 mark the download and parse stages.
                 _bwLoadFromXML.ReportProgress(1)
-                ' real implementation of a backgroundworker
 
                 Dim url As String = String.Format("https://services.jupix.co.uk/api/get_properties.php?clientID={0}&passphrase={1}&version=2.0", My.Settings.JupixClientID, My.Settings.JupixPassphrase)
                 Dim client As New WebClient()

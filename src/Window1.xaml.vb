@@ -1,5 +1,4 @@
 #Region "Imports"
-Imports PSGCarousel
 Imports System.ComponentModel
 Imports System.Threading.Thread
 Imports System.Windows
@@ -75,7 +74,7 @@ Partial Public Class Window1
     ''' </summary>
     Private _currPrefix As String = "£"
 
-#End Region  'Done
+#End Region
 
 
 #Region "Constructors"
@@ -121,7 +120,7 @@ Partial Public Class Window1
 
     End Sub
 
-#End Region  'Done
+#End Region
 
 #Region "Controls"
 
@@ -129,7 +128,7 @@ Partial Public Class Window1
     Friend WithEvents grdBeds As Grid
 
 
-#End Region  'Done
+#End Region
 
 #Region "Functions"
 
@@ -170,7 +169,7 @@ Partial Public Class Window1
         End If
         ' Returns "" for DBNull, for an id of zero or less, and when no row matches.
         Return tempstring
-    End Function  'Done
+    End Function
 
     Public Function ep_u_setting_FETCH(ByVal Section As String, ByVal SettingKey As String) As String
         Dim returnvalue As String
@@ -196,7 +195,7 @@ Partial Public Class Window1
             End With
         End Using
         Return returnvalue
-    End Function 'Done
+    End Function
 
     Public Function ep_u_office_fetch_all() As DataTable
         Using ep_u_office_fetch_all_cnn As New SqlConnection(_connString)
@@ -216,7 +215,7 @@ Partial Public Class Window1
                 ep_u_office_fetch_all = tempdatatable
             End With
         End Using
-    End Function 'Done
+    End Function
 
     Public Function getQuickPropertyGroups(ByVal officeid As Integer) As DataTable
         Using connection As New SqlClient.SqlConnection(_connString)
@@ -231,7 +230,7 @@ Partial Public Class Window1
                 getQuickPropertyGroups = tempdatatable
             End With
         End Using
-    End Function 'Done
+    End Function
 
     Public Function createPropertyListDynamic(ByVal q1 As Integer) As Integer
         Using connection As New SqlClient.SqlConnection(_connString)
@@ -263,7 +262,7 @@ Partial Public Class Window1
                 createPropertyListDynamic = retval
             End With
         End Using
-    End Function 'Done
+    End Function
 
     Public Function ep_u_property_fetch_list_byepview_extended(ByVal epvid As Integer) As DataTable
         Using connection As New SqlClient.SqlConnection(_connString)
@@ -278,7 +277,7 @@ Partial Public Class Window1
                 ep_u_property_fetch_list_byepview_extended = tempDataTable
             End With
         End Using
-    End Function 'Done
+    End Function
 
     Public Function ep_u_roomphoto_junc_FETCH_group(ByVal propertyid As Integer) As DataTable
         ' For an id of zero or less no query runs and Nothing is returned rather than an empty
@@ -300,7 +299,7 @@ Partial Public Class Window1
         Else
             ep_u_roomphoto_junc_FETCH_group = Nothing
         End If
-    End Function 'Done
+    End Function
 
     ''' <summary>
     ''' Retrieves the storage currency from the configuration.
@@ -345,7 +344,7 @@ Partial Public Class Window1
             Case Else
                 getGlobalCurrency = "£"
         End Select
-    End Function 'Done
+    End Function
 
     Public Function ep_en_epvid_FETCH(ByVal epvid As Integer) As String
         Using connection As New SqlClient.SqlConnection(_connString)
@@ -372,7 +371,7 @@ Partial Public Class Window1
                 ep_en_epvid_FETCH = cachedText
             End With
         End Using
-    End Function 'Done
+    End Function
 
 
 #End Region
