@@ -36,8 +36,8 @@ Partial Public Class Window1
         ' Only program 4 downloads from Jupix. Every program then loads the saved file below.
         If My.Settings.GlobalProgram = 4 Then
 
-            Dim temp As New PropertySlideShow
-            temp.Properties = New List(Of PropertyRecord)
+            Dim feedSlideShow As New PropertySlideShow
+            feedSlideShow.Properties = New List(Of PropertyRecord)
             ' Both the client ID and the passphrase must be set before any request is made.
             If My.Settings.JupixClientID <> String.Empty And My.Settings.JupixPassphrase <> String.Empty Then
 
@@ -70,20 +70,18 @@ Partial Public Class Window1
                     _bwLoadFromXML.ReportProgress(2)
                     ' Descendants finds property elements at any depth in the response, not only
                     ' direct children of the root.
-                    Dim property_list = (From prop In XDocument.Parse(xmlSource).Descendants("property")
-                                                 Select prop).ToList()
-                    Dim propertycount As Integer = property_list.Count
+                    Dim propertyList = XDocument.Parse(xmlSource).Descendants("property").ToList()
+                    Dim propertycount As Integer = propertyList.Count
                     Dim xmlCount As Integer = 0
                     'we have a list of properties, now parse them and turn into slideshow
-                    For Each _property As XElement In property_list
-                        Dim flags = False
-                        Dim _flags = (From f In _property.Element("flags").Descendants("flag")
-                                      Select f).ToList()
-                        For Each flag In _flags
+                    For Each _property As XElement In propertyList
+                        Dim onDisplay = False
+                        Dim flagList = _property.Element("flags").Descendants("flag").ToList()
+                        For Each flag In flagList
                             ' The match is exact and case-sensitive. Only properties carrying this
                             ' flag text are shown on the display.
                             If flag.Value = "Jupix Carousel" Then
-                                flags = True
+                                onDisplay = True
                             End If
                         Next
 
@@ -95,7 +93,7 @@ Partial Public Class Window1
                             dept = _property.Element("department").Value
                         End If
 
-                        If flags Then
+                        If onDisplay Then
 
                             ' AndAlso binds tighter than Or. A record is therefore kept when
                             ' JupixDepartment is empty, or when it equals this property's
@@ -160,40 +158,28 @@ Partial Public Class Window1
                                     Select Case qualifier
                                         Case 1
                                             priceQualifier = "Asking Price Of"
-                                            Exit Select
                                         Case 2
                                             priceQualifier = "Fixed Price"
-                                            Exit Select
                                         Case 3
                                             priceQualifier = "From"
-                                            Exit Select
                                         Case 4
                                             priceQualifier = "Guide Price"
-                                            Exit Select
                                         Case 5
                                             priceQualifier = "Offers In Region Of"
-                                            Exit Select
                                         Case 6
                                             priceQualifier = "Offers Over"
-                                            Exit Select
                                         Case 7
                                             priceQualifier = "Auction Guide Price"
-                                            Exit Select
                                         Case 8
                                             priceQualifier = "Sale By Tender"
-                                            Exit Select
                                         Case 9
                                             priceQualifier = "Shared Ownership"
-                                            Exit Select
                                         Case 10
                                             priceQualifier = "Offers In Excess Of"
-                                            Exit Select
                                         Case 11
                                             priceQualifier = "Offers Invited"
-                                            Exit Select
                                         Case 12
                                             priceQualifier = "Starting Bid"
-                                            Exit Select
                                     End Select
 
                                     pr.Price.Qualifier = priceQualifier
@@ -238,13 +224,10 @@ Partial Public Class Window1
                                         Select Case qualifier
                                             Case 1
                                                 lettingQualifier = "PCM"
-                                                Exit Select
                                             Case 2
                                                 lettingQualifier = "PW"
-                                                Exit Select
                                             Case 3
                                                 lettingQualifier = "PA"
-                                                Exit Select
                                         End Select
 
                                         pr.Price.Qualifier = lettingQualifier
@@ -354,22 +337,16 @@ Partial Public Class Window1
                                         Select Case avail
                                             Case 1
                                                 availability = "On Hold"
-                                                Exit Select
                                             Case 2
                                                 availability = "For Sale"
-                                                Exit Select
                                             Case 3
                                                 availability = "Under Offer"
-                                                Exit Select
                                             Case 4
                                                 availability = "Sold STC"
-                                                Exit Select
                                             Case 5
                                                 availability = "Sold"
-                                                Exit Select
                                             Case 7
                                                 availability = "Withdrawn"
-                                                Exit Select
                                         End Select
 
                                     ElseIf dept = "Lettings" Then
@@ -377,22 +354,16 @@ Partial Public Class Window1
                                         Select Case avail
                                             Case 1
                                                 availability = "On Hold"
-                                                Exit Select
                                             Case 2
                                                 availability = "To Let"
-                                                Exit Select
                                             Case 3
                                                 availability = "References Pending"
-                                                Exit Select
                                             Case 4
                                                 availability = "Let Agreed"
-                                                Exit Select
                                             Case 5
                                                 availability = "Let"
-                                                Exit Select
                                             Case 6
                                                 availability = "Withdrawn"
-                                                Exit Select
                                         End Select
 
                                     ElseIf dept = "Commercial" Then
@@ -400,61 +371,44 @@ Partial Public Class Window1
                                         Select Case avail
                                             Case 1
                                                 availability = "On Hold"
-                                                Exit Select
                                             Case 2
                                                 availability = "For Sale"
-                                                Exit Select
                                             Case 3
                                                 availability = "To Let"
-                                                Exit Select
                                             Case 4
                                                 availability = "For Sale / To Let"
-                                                Exit Select
                                             Case 5
                                                 availability = "Under Offer"
-                                                Exit Select
                                             Case 6
                                                 availability = "Sold STC"
-                                                Exit Select
                                             Case 7
                                                 availability = "Exchanged"
-                                                Exit Select
                                             Case 8
                                                 availability = "Completed"
-                                                Exit Select
                                             Case 9
                                                 availability = "Let Agreed"
-                                                Exit Select
                                             Case 10
                                                 availability = "Let"
-                                                Exit Select
                                             Case 11
                                                 availability = "Withdrawn"
-                                                Exit Select
                                         End Select
 
                                     ElseIf dept = "Agricultural" Then
 
-                                        ' Seems to have other falgs
+                                        ' Seems to have other flags
                                         Select Case avail
                                             Case 1
                                                 availability = "On Hold"
-                                                Exit Select
                                             Case 2
                                                 availability = "For Sale"
-                                                Exit Select
                                             Case 3
                                                 availability = "Under Offer"
-                                                Exit Select
                                             Case 4
                                                 availability = "Sold STC"
-                                                Exit Select
                                             Case 5
                                                 availability = "Sold"
-                                                Exit Select
                                             Case 7
                                                 availability = "Withdrawn"
-                                                Exit Select
                                         End Select
                                     End If
 
@@ -467,11 +421,10 @@ Partial Public Class Window1
                                 pr.Files = New Files
                                 xmlImages = _property.Element("images")
 
-                                Dim _imgs As List(Of XElement) = (From i In xmlImages.Descendants("image")
-                                                     Select i).ToList()
+                                Dim imageList As List(Of XElement) = xmlImages.Descendants("image").ToList()
 
                                 fileCount = 0
-                                For Each image In _imgs
+                                For Each image In imageList
                                     ' At most 8 images are kept per property, counted only when
                                     ' the file exists locally. The first becomes MainPhotoPath,
                                     ' and the rest are added as photos numbered 1 to 7.
@@ -526,11 +479,10 @@ Partial Public Class Window1
 
                                 If xmlFloorplan IsNot Nothing Then
 
-                                    Dim _floorplans As List(Of XElement) = (From i In xmlFloorplan.Descendants("floorplan")
-                                                         Select i).ToList()
+                                    Dim floorplanList As List(Of XElement) = xmlFloorplan.Descendants("floorplan").ToList()
 
                                     Dim fpCount As Integer = 0
-                                    For Each image In _floorplans
+                                    For Each image In floorplanList
                                         ' At most 4 floorplans per property are kept, counted only
                                         ' when the file exists locally.
                                         If fpCount < 4 Then
@@ -583,7 +535,7 @@ Partial Public Class Window1
                                     End If
                                 End If
 
-                                temp.Properties.Add(pr)
+                                feedSlideShow.Properties.Add(pr)
                             End If
                         End If
                         xmlCount += 1
@@ -595,13 +547,13 @@ Partial Public Class Window1
 
                     ' This writes only when the download succeeded, overwriting the previous file
                     ' as UTF-8 at the path passed as the worker argument.
-                    Dim aXS As New XmlSerializer(GetType(PropertySlideShow))
+                    Dim serializer As New XmlSerializer(GetType(PropertySlideShow))
                     Dim _savePath As String = e.Argument.ToString
 
                     Try
                         ' With append set to False, the old list is replaced rather than extended.
                         Dim writer As TextWriter = New StreamWriter(_savePath, False, System.Text.Encoding.UTF8)
-                        aXS.Serialize(writer, temp)
+                        serializer.Serialize(writer, feedSlideShow)
                         writer.Close()
                     Catch ex As Exception
                         MessageBox.Show("Cannot write xml data " + _savePath)
@@ -619,14 +571,14 @@ Partial Public Class Window1
 
         Dim _propertiesPath As String = e.Argument.ToString
 
-        Dim _propertySlideShow As New PropertySlideShow
+        Dim loadedSlideShow As New PropertySlideShow
         If IO.File.Exists(_propertiesPath) Then
             Dim reader As New StreamReader(_propertiesPath)
             ' If deserialisation fails, the new empty PropertySlideShow is kept.
             ' RunWorkerCompleted then reports that no properties were loaded.
-            Dim xmlSerialiser As New XmlSerializer((_propertySlideShow.GetType))
+            Dim xmlSerialiser As New XmlSerializer(GetType(PropertySlideShow))
             Try
-                _propertySlideShow = DirectCast(xmlSerialiser.Deserialize(reader), PropertySlideShow)
+                loadedSlideShow = DirectCast(xmlSerialiser.Deserialize(reader), PropertySlideShow)
             Catch ex As Exception
             End Try
             reader.Close()
@@ -635,8 +587,8 @@ Partial Public Class Window1
         ' With program 3 the saved file holds paths relative to WorkingDirectory, and they are
         ' made absolute here. Program 4 already wrote full local paths, so it needs no change.
         If My.Settings.GlobalProgram = 3 Then
-            If _propertySlideShow.Properties IsNot Nothing Then
-                For Each prop As PropertyRecord In _propertySlideShow.Properties
+            If loadedSlideShow.Properties IsNot Nothing Then
+                For Each prop As PropertyRecord In loadedSlideShow.Properties
                     prop.MainPhotoPath = IO.Path.Combine(My.Settings.WorkingDirectory, prop.MainPhotoPath)
                     For Each photo As rsFile In prop.Files.Photos
                         photo.URL = IO.Path.Combine(My.Settings.WorkingDirectory, photo.URL)
@@ -649,7 +601,7 @@ Partial Public Class Window1
 
         ElseIf My.Settings.GlobalProgram = 4 Then
 
-            If _propertySlideShow.Properties IsNot Nothing Then
+            If loadedSlideShow.Properties IsNot Nothing Then
                 ' Cleanup runs only when at least one image or floorplan was confirmed on disk in
                 ' this run. A failed listing download, or a feed with no flagged properties,
                 ' leaves existingFiles empty, so the cached files are kept for the saved list to
@@ -686,13 +638,8 @@ Partial Public Class Window1
                 End If
             End If
         End If
-        ' The local variable shadows the field of the same name, so Me is needed to publish the
-        ' result for RunWorkerCompleted.
-        Me._propertySlideShow = _propertySlideShow
-
-        ' Only the local reference is cleared. The field set on the line above still holds the
-        ' slideshow.
-        _propertySlideShow = Nothing
+        ' RunWorkerCompleted shows what the field holds.
+        Me._propertySlideShow = loadedSlideShow
 
     End Sub
 
