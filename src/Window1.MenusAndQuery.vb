@@ -239,10 +239,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                 Dim LogoDestination As String = "rslogo.png"
                 Dim destinationPath As String = ""
 
-                If _
-                    My.Settings.GlobalProgram > _
-                    1 _
-                    Then
+                If My.Settings.GlobalProgram > 1 Then
                     If My.Settings.WorkingDirectory <> "" Then
                         destinationPath = Path.Combine(My.Settings.WorkingDirectory, LogoDestination)
                     End If
@@ -328,15 +325,12 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                         End While
                     End If
 
-                    counter = 0
                     Try
                         ' If the copy fails, the error is shown and setCustomLogo still runs.
                         File.Copy(logoFile.FileName, destinationPath, True)
                     Catch ex As Exception
                         MsgBox(ex.Message)
                     End Try
-
-                    counter = 0
 
                     setCustomLogo()
 
@@ -371,14 +365,14 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
     ''' reloaded only when GlobalProgram is 4 and at least one of the three changed.
     ''' </summary>
     Private Sub mnuConfiguration_Click(sender As Object, e As System.Windows.RoutedEventArgs)
-        Dim jcID As String = My.Settings.JupixClientID
-        Dim jpp As String = My.Settings.JupixPassphrase
-        Dim jmw As String = My.Settings.JupixDepartment
+        Dim clientId As String = My.Settings.JupixClientID
+        Dim passphrase As String = My.Settings.JupixPassphrase
+        Dim department As String = My.Settings.JupixDepartment
 
         LoadConfig()
 
         If My.Settings.GlobalProgram = 4 Then
-            If jcID <> My.Settings.JupixClientID Or jpp <> My.Settings.JupixPassphrase Or jmw <> My.Settings.JupixDepartment Then
+            If clientId <> My.Settings.JupixClientID Or passphrase <> My.Settings.JupixPassphrase Or department <> My.Settings.JupixDepartment Then
                 loadFromXML()
             End If
         End If
@@ -448,11 +442,10 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
         Dim err As Boolean = False
         Try
             Dim dt As New DataTable()
-            Dim stngVal1 As String = ep_u_setting_FETCH("property", "rentalpoa")
+            Dim rentalPoaText As String = ep_u_setting_FETCH("property", "rentalpoa")
             ' If the rental POA text setting is blank, it falls back to "POA".
-            If stngVal1 = String.Empty Then stngVal1 = "POA"
+            If rentalPoaText = String.Empty Then rentalPoaText = "POA"
             dt = ep_u_property_fetch_list_byepview_extended(_epvid)
-            err = False
             Dim i As Integer = 0
 
             If _tempPropertySlideShow Is Nothing Then
@@ -526,7 +519,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                         Dim town As String = getDBString(row("town"))
                         Dim county As String = getDBString(row("county"))
                         Dim postcode As String = getDBString(row("postcode"))
-                        Dim country As String = getDBString((row("country")))
+                        Dim country As String = getDBString(row("country"))
                         Dim address As String = formatPropertyAddress(If(My.Settings.AddressHousename, housename, ""), If(My.Settings.AddressHousenumber, housenumber, ""), If(My.Settings.AddressLocality, locality, ""), If(My.Settings.AddressArea, area, ""), If(My.Settings.AddressStreet, street, ""), If(My.Settings.AddressTown, town, ""), If(My.Settings.AddressCounty, county, ""), If(My.Settings.AddressPostcode, postcode, ""))
 
                         p.Address = New Carousel.Address(address, housename, street, locality, area, town, county, postcode, country)
@@ -551,7 +544,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                         Select Case recordType
                             Case 24 'rental
                                 If rentalPOA Then
-                                    pr.Formatted = stngVal1
+                                    pr.Formatted = rentalPoaText
                                 Else
                                     pr.Formatted = Trim(formatAmount(rentalPrice) & " " & rpqQualifier)
                                 End If
@@ -592,7 +585,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                         ' If fetching room names fails, the table stays empty and the photos load
                         ' without descriptions.
                         Try
-                            roomphotos = ep_u_roomphoto_junc_FETCH_group(CInt(rowPropertyId))
+                            roomphotos = ep_u_roomphoto_junc_FETCH_group(rowPropertyId)
                         Catch ex As Exception
 
                         End Try
@@ -636,7 +629,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
                     ' i is counted from zero, so the bar never reaches 100: with 10 rows it
                     ' reports 0, 10, ... 90. An empty table skips the loop, so there is no
                     ' division by zero.
-                    _bwLoadFromDataBase.ReportProgress(CInt(((i) / dt.Rows.Count) * 100))
+                    _bwLoadFromDataBase.ReportProgress(CInt(i / dt.Rows.Count * 100))
                 Next
             End If
 
@@ -686,7 +679,7 @@ Private Sub Window1_Closing(sender As Object, e As System.ComponentModel.CancelE
     End Function
 
     Private Sub _bwLoadFromDataBase_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles _bwLoadFromDataBase.ProgressChanged
-        ProgressBar1.Value = (e.ProgressPercentage)
+        ProgressBar1.Value = e.ProgressPercentage
 
     End Sub
 
