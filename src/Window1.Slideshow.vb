@@ -175,17 +175,17 @@ Partial Public Class Window1
         Dim imgWidthLarge As Double = 1000
         Dim imgHeightLarge As Double = imgWidthLarge / 6 * 4
 
-        Dim objP = Me._propertySlideShow.CurrentProperty
+        Dim current = Me._propertySlideShow.CurrentProperty
 
-        For i As Integer = 0 To objP.Files.Photos.Count - 1
-            Dim fL As rsFile
-            fL = objP.Files.Photos(i)
-            Dim intImage = fL.URL
+        For i As Integer = 0 To current.Files.Photos.Count - 1
+            Dim photo As rsFile
+            photo = current.Files.Photos(i)
+            Dim imagePath = photo.URL
 
             Dim imgsrc As ImageSource
-            imgsrc = Me.resizeanypic(intImage, CInt(imgWidth), CInt(imgHeight), True, False, False)
+            imgsrc = Me.resizeanypic(imagePath, CInt(imgWidth), CInt(imgHeight), True, False, False)
             Dim imgsrcL As ImageSource
-            imgsrcL = Me.resizeanypic(intImage, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
+            imgsrcL = Me.resizeanypic(imagePath, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
 
             ' Once the show has moved on, nothing more of this property is added.
             If CType(sender, BackgroundWorker).CancellationPending Then
@@ -203,12 +203,9 @@ Partial Public Class Window1
             If imgsrcL IsNot Nothing AndAlso imgsrcL.CanFreeze Then
                 imgsrcL.Freeze()
                 listInternalsLarge.Add(imgsrcL)
-                listInternalsCaptions.Add(fL.Caption)
+                listInternalsCaptions.Add(photo.Caption)
             End If
-            fL = Nothing
         Next
-
-        objP = Nothing
     End Sub
 
     Private Sub _bwLoadInternals_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadInternals.RunWorkerCompleted
@@ -225,19 +222,19 @@ Partial Public Class Window1
         Dim imgHeightLarge As Double = 1000
         Dim imgWidthLarge As Double = 1000
 
-        Dim objP = Me._propertySlideShow.CurrentProperty
+        Dim current = Me._propertySlideShow.CurrentProperty
 
-        For i As Integer = 0 To objP.Files.Floorplans.Count - 1
-            Dim fL As rsFile
-            fL = objP.Files.Floorplans(i)
-            Dim intImage = fL.URL
+        For i As Integer = 0 To current.Files.Floorplans.Count - 1
+            Dim floorplan As rsFile
+            floorplan = current.Files.Floorplans(i)
+            Dim imagePath = floorplan.URL
 
 
 
             Dim imgsrc As ImageSource
-            imgsrc = Me.resizeanypic(intImage, CInt(imgWidth), CInt(imgHeight), False, False, False)
+            imgsrc = Me.resizeanypic(imagePath, CInt(imgWidth), CInt(imgHeight), False, False, False)
             Dim imgsrcL As ImageSource
-            imgsrcL = Me.resizeanypic(intImage, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
+            imgsrcL = Me.resizeanypic(imagePath, CInt(imgWidthLarge), CInt(imgHeightLarge), False, False, False)
 
             If CType(sender, BackgroundWorker).CancellationPending Then
                 e.Cancel = True
@@ -252,14 +249,10 @@ Partial Public Class Window1
             If imgsrcL IsNot Nothing Then
                 imgsrcL.Freeze()
                 listInternalsLarge.Add(imgsrcL)
-                listInternalsCaptions.Add(fL.Caption)
+                listInternalsCaptions.Add(floorplan.Caption)
             End If
 
-            fL = Nothing
-
         Next
-
-        objP = Nothing
     End Sub
 
     Private Sub _bwLoadFloorplans_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bwLoadFloorplans.RunWorkerCompleted
@@ -419,15 +412,16 @@ Partial Public Class Window1
                         LoadQuery(_selectedQuickGroup)
 
                     Else
-                        Dim strvpid As String = String.Empty
-                        ' Errors from these database calls are swallowed. A failure leaves strvpid
-                        ' empty or _epvid unchanged, and the show carries on with the old query.
+                        Dim fetchedEpViewText As String = String.Empty
+                        ' Errors from these database calls are swallowed. A failure leaves
+                        ' fetchedEpViewText empty or _epvid unchanged, and the show carries on with
+                        ' the old query.
                         Try
-                            strvpid = ep_en_epvid_FETCH(_epvid)
+                            fetchedEpViewText = ep_en_epvid_FETCH(_epvid)
                         Catch ex As Exception
                             'nvm
                         End Try
-                        If _cachedEpViewText <> strvpid Then
+                        If _cachedEpViewText <> fetchedEpViewText Then
                             'there is a change to record
                             Dim newepvid As Integer = 0
                             Try
