@@ -45,12 +45,11 @@ Partial Public Class Window1
 
             conn.Open()
             cmd.ExecuteNonQuery()
-            ' This local hides the field _epvid, so the field is not changed here. Callers must
-            ' keep the returned value themselves.
-            Dim _epvid As Integer = cmd.Parameters("@epvid").Value
+            ' The field _epvid is not changed here. Callers keep the returned value themselves.
+            Dim newEpvid As Integer = cmd.Parameters("@epvid").Value
 
             conn.Close()
-            Return _epvid
+            Return newEpvid
         End Using
 
     End Function
@@ -131,15 +130,6 @@ Partial Public Class Window1
         Else
             Return 0
         End If
-    End Function
-
-    ''' <summary>
-    ''' Assigns value to target and returns the same value, so an assignment can be used inside an
-    ''' expression.
-    ''' </summary>
-    Private Shared Function InlineAssignHelper(Of T)(ByRef target As T, ByVal value As T) As T
-        target = value
-        Return value
     End Function
 
     Public Function formatPropertyAddress(housename As String, housenumber As String, locality As String, area As String, street As String, town As String, county As String, postcode As String) As String

@@ -311,7 +311,7 @@ Partial Public Class Window1
     ''' <returns>£, €, or $</returns>
     ''' <remarks></remarks>
     Public Function getGlobalCurrency() As String
-        Dim _curr As Integer = 0
+        Dim currencyCode As Integer = 0
         Using connection As New SqlConnection(_connString)
             Dim commandCurrency As New SqlCommand("ep_u_configuration_FETCH")
             With commandCurrency
@@ -324,7 +324,7 @@ Partial Public Class Window1
                     ' With several configuration rows, the last non-null storagecurrency wins.
                     While reader.Read()
                         If Not reader("storagecurrency") Is DBNull.Value Then
-                            _curr = CType(reader("storagecurrency"), Integer)
+                            currencyCode = CType(reader("storagecurrency"), Integer)
                         End If
                     End While
                 End If
@@ -334,7 +334,7 @@ Partial Public Class Window1
         End Using
         ' No rows, a null value or an unknown code all leave 0 or an unmatched number, which falls
         ' through to the pound sign.
-        Select Case _curr
+        Select Case currencyCode
             Case 230
                 getGlobalCurrency = "£"
             Case 231
@@ -361,8 +361,7 @@ Partial Public Class Window1
                     While rs.Read()
                         ' A null epview is skipped, so no rows or only null rows return "".
                         If Not rs("epview") Is DBNull.Value Then
-                            Dim _epViewText As String = Trim(CType(rs("epview"), String))
-                            cachedText = _epViewText
+                            cachedText = Trim(CType(rs("epview"), String))
                         End If
                     End While
                 End If
