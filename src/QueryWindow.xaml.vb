@@ -68,12 +68,12 @@ Public Class QueryWindow
 
     Function ep_u_office_fetch_all() As DataTable
         Using thisConnection As New System.Data.SqlClient.SqlConnection(_connString)
-            Dim ofiaddCommand = New System.Data.SqlClient.SqlCommand("ep_u_office_fetch_all")
-            ofiaddCommand.Connection = thisConnection
-            ofiaddCommand.CommandType = System.Data.CommandType.StoredProcedure
+            Dim command = New System.Data.SqlClient.SqlCommand("ep_u_office_fetch_all")
+            command.Connection = thisConnection
+            command.CommandType = System.Data.CommandType.StoredProcedure
 
             Dim datatable As New DataTable
-            Dim adapter As New SqlDataAdapter(ofiaddCommand)
+            Dim adapter As New SqlDataAdapter(command)
             ' Fill opens and closes the connection itself.
             adapter.Fill(datatable)
 

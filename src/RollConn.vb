@@ -46,12 +46,12 @@ Public Class RollConn
         If _Brand = 2 Then localser = "PSGLive" 'Webunit Brand
         Dim connstring = String.Empty
         Dim wansql = String.Empty
-        Dim waninifullpath As String = My.Computer.FileSystem.CombinePath(localPath, "E_WS.ini")
+        Dim wsIniFullPath As String = My.Computer.FileSystem.CombinePath(localPath, "E_WS.ini")
         Dim ServConnString = String.Empty
-        Dim lanpath = String.Empty
+        Dim lanIniPath = String.Empty
         Dim servIniFullPath = String.Empty
-        If File.Exists(waninifullpath) Then
-            Dim inifile As New StreamReader(waninifullpath)
+        If File.Exists(wsIniFullPath) Then
+            Dim inifile As New StreamReader(wsIniFullPath)
             Do Until inifile.EndOfStream
                 Dim sline = inifile.ReadLine
                 ' This prefix check is case-sensitive, unlike the E_LAN.ini checks. If LANPATH
@@ -70,7 +70,7 @@ Public Class RollConn
                         ServConnString = My.Computer.FileSystem.CombinePath(servIniFullPath, localser)
                     End If
                     _ProgDir = localser
-                    lanpath = My.Computer.FileSystem.CombinePath(ServConnString, "E_LAN.ini")
+                    lanIniPath = My.Computer.FileSystem.CombinePath(ServConnString, "E_LAN.ini")
                     ServConnString = My.Computer.FileSystem.CombinePath(ServConnString, "E_WAN.ini")
                     _lanPath = servIniFullPath
                 End If
@@ -81,18 +81,18 @@ Public Class RollConn
         End If
         ' This path is empty when E_WS.ini had no LANPATH line, so the office and brand keep their
         ' previous values.
-        If lanpath <> "" AndAlso File.Exists(lanpath) Then
-            Dim inifile As New StreamReader(lanpath)
+        If lanIniPath <> "" AndAlso File.Exists(lanIniPath) Then
+            Dim inifile As New StreamReader(lanIniPath)
             Do Until inifile.EndOfStream
                 Dim sline = inifile.ReadLine
                 'Check for and ID number
                 If Left(sline, 9).ToUpper = "OFFICEID=" Then
-                    Dim boff As String = Right(sline, sline.Length - 9)
-                    Dim oInt As Integer = _iniofficeid
+                    Dim officeText As String = Right(sline, sline.Length - 9)
+                    Dim officeId As Integer = _iniofficeid
                     ' TryParse writes 0 on failure, so an unreadable OFFICEID gives 0, not the
                     ' previous value.
-                    Integer.TryParse(boff, oInt)
-                    _iniofficeid = oInt
+                    Integer.TryParse(officeText, officeId)
+                    _iniofficeid = officeId
                 End If
                 If Left(sline, 8).ToUpper = "BRANDID=" Then
                     _BrandedId = Right(sline, sline.Length - 8)
@@ -154,24 +154,24 @@ Public Class RollConn
         Dim returnvalue As Integer
         Using thisConnection As New System.Data.SqlClient.SqlConnection(connstring)
 
-            Dim updateSalesCommand As SqlClient.SqlCommand = New SqlClient.SqlCommand("ep_u_user_validate")
-            updateSalesCommand.Connection = thisConnection
-            updateSalesCommand.CommandType = System.Data.CommandType.StoredProcedure
-            updateSalesCommand.CommandTimeout = 60
+            Dim command As SqlClient.SqlCommand = New SqlClient.SqlCommand("ep_u_user_validate")
+            command.Connection = thisConnection
+            command.CommandType = System.Data.CommandType.StoredProcedure
+            command.CommandTimeout = 60
 
-            Dim returnParam As SqlParameter = updateSalesCommand.Parameters.Add("@intReturnCode", SqlDbType.Int)
+            Dim returnParam As SqlParameter = command.Parameters.Add("@intReturnCode", SqlDbType.Int)
             returnParam.Direction = ParameterDirection.ReturnValue
-            Dim useridparam As SqlParameter = updateSalesCommand.Parameters.AddWithValue("@userid", 0)
-            Dim usernameparam As SqlParameter = updateSalesCommand.Parameters.AddWithValue("@username", String.Empty)
-            Dim officeidparam As SqlParameter = updateSalesCommand.Parameters.AddWithValue("@brandid", 0)
-            Dim boolparam As SqlParameter = updateSalesCommand.Parameters.AddWithValue("@guid", brandGuid)
+            Dim useridparam As SqlParameter = command.Parameters.AddWithValue("@userid", 0)
+            Dim usernameparam As SqlParameter = command.Parameters.AddWithValue("@username", String.Empty)
+            Dim officeidparam As SqlParameter = command.Parameters.AddWithValue("@brandid", 0)
+            Dim guidparam As SqlParameter = command.Parameters.AddWithValue("@guid", brandGuid)
             useridparam.Direction = System.Data.ParameterDirection.InputOutput
             usernameparam.Direction = System.Data.ParameterDirection.InputOutput
             officeidparam.Direction = System.Data.ParameterDirection.InputOutput
-            boolparam.Direction = System.Data.ParameterDirection.Input
+            guidparam.Direction = System.Data.ParameterDirection.Input
 
             thisConnection.Open()
-            updateSalesCommand.ExecuteNonQuery()
+            command.ExecuteNonQuery()
             thisConnection.Close()
             ' Output parameters are filled once ExecuteNonQuery returns, so reading them after
             ' Close is valid.

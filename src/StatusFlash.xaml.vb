@@ -1,8 +1,8 @@
 Imports System.Windows.Media
 
 ''' <summary>
-''' Use this control to show the sucess of a sql call. 
-''' It smoothly fades itself flashPath
+''' Use this control to show the success of a sql call.
+''' It smoothly fades itself out.
 ''' </summary>
 Partial Public Class StatusFlash
     ''' <summary>

@@ -58,7 +58,6 @@ Partial Public Class ChangeIcons
                 MsgBox(ex.Message)
             End Try
             Dim bmi As BitmapSource
-            bmi = Nothing
             ' The old path matches the default Source declared in the XAML.
             bmi = New BitmapImage(New Uri(old, UriKind.Relative))
             If bmi IsNot Nothing Then

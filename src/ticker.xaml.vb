@@ -116,7 +116,7 @@ Public Class ticker
         fadeout()
     End Sub
 
-    Public Sub fadeout( )
+    Public Sub fadeout()
 
         Dim _fadeOut As DoubleAnimation = New DoubleAnimation()
         _fadeOut.AutoReverse = False
@@ -160,14 +160,14 @@ Public Class ticker
                 tickerList.Add(thisTickerItem)
             End If
 
-            Dim interimRecordsList As XmlNodeList = _rssDoc.SelectNodes("rss/channel/item")
+            Dim itemNodes As XmlNodeList = _rssDoc.SelectNodes("rss/channel/item")
             Dim thisDate As System.DateTime = Nothing
             Dim thisTitle As String = ""
             Dim thisLink As String = ""
             Dim thisDesc As String = ""
 
-            For i As Integer = 0 To interimRecordsList.Count - 1
-                t = interimRecordsList.Item(i).SelectSingleNode("pubDate")
+            For i As Integer = 0 To itemNodes.Count - 1
+                t = itemNodes.Item(i).SelectSingleNode("pubDate")
                 If (t IsNot Nothing) Then
                     ' The pubDate text is converted to a Date implicitly; text that cannot be
                     ' converted throws and ends the whole read.
@@ -178,21 +178,21 @@ Public Class ticker
                     thisDate = Nothing
                 End If
 
-                t = interimRecordsList.Item(i).SelectSingleNode("title")
+                t = itemNodes.Item(i).SelectSingleNode("title")
                 If (t IsNot Nothing) Then
                     thisTitle = cleanText(t.InnerText)
                 Else
                     thisTitle = ""
                 End If
 
-                t = interimRecordsList.Item(i).SelectSingleNode("link")
+                t = itemNodes.Item(i).SelectSingleNode("link")
                 If (t IsNot Nothing) Then
                     thisLink = t.InnerText
                 Else
                     thisLink = ""
                 End If
 
-                t = interimRecordsList.Item(i).SelectSingleNode("description")
+                t = itemNodes.Item(i).SelectSingleNode("description")
                 If (t IsNot Nothing) Then
                     thisDesc = cleanText(t.InnerText)
                 Else
@@ -216,41 +216,41 @@ Public Class ticker
         addTickerList()
     End Sub
 
-    Public Sub addTickerList( )
+    Public Sub addTickerList()
         Me.stkTicker.Children.Clear()
         Dim thisHPanel As StackPanel = New StackPanel
         thisHPanel.Orientation = Orientation.Horizontal
-        Dim tickerListIterator As Integer = 0
+        Dim position As Integer = 0
 
         For Each item In tickerList
             Dim thisSPanel As StackPanel = New StackPanel
             thisSPanel.Margin = New Thickness(0, 0, 30, 10)
             thisSPanel.Orientation = Orientation.Vertical
             thisSPanel.VerticalAlignment = Windows.VerticalAlignment.Bottom
-            Dim thistextl As TextBlock = New TextBlock
-            thistextl.FontFamily = Me.tickerFontFamily
-            thistextl.FontSize = Me.tickerFontSize
-            thistextl.FontWeight = FontWeights.Bold
-            thistextl.HorizontalAlignment = Windows.HorizontalAlignment.Left
-            thistextl.Text = item.title
+            Dim titleText As TextBlock = New TextBlock
+            titleText.FontFamily = Me.tickerFontFamily
+            titleText.FontSize = Me.tickerFontSize
+            titleText.FontWeight = FontWeights.Bold
+            titleText.HorizontalAlignment = Windows.HorizontalAlignment.Left
+            titleText.Text = item.title
             ' Even positions use the primary colour and odd ones the secondary, counting the
             ' channel title as position 0.
-            If (tickerListIterator Mod 2 = 0) Then
-                thistextl.Foreground = New SolidColorBrush(Me.primaryColour)
+            If (position Mod 2 = 0) Then
+                titleText.Foreground = New SolidColorBrush(Me.primaryColour)
             Else
-                thistextl.Foreground = New SolidColorBrush(Me.secondaryColour)
+                titleText.Foreground = New SolidColorBrush(Me.secondaryColour)
             End If
 
-            Dim thistextr As TextBlock = New TextBlock
-            thistextr.FontSize = 7
-            thistextr.HorizontalAlignment = Windows.HorizontalAlignment.Right
+            Dim dateText As TextBlock = New TextBlock
+            dateText.FontSize = 7
+            dateText.HorizontalAlignment = Windows.HorizontalAlignment.Right
             If item.pubDate > CDate("01/01/1900") Then
-                thistextr.Text = item.pubDate.ToString("dd/MM/yy HH:mm")
+                dateText.Text = item.pubDate.ToString("dd/MM/yy HH:mm")
             End If
 
-            tickerListIterator += 1
-            thisSPanel.Children.Add(thistextl)
-            thisSPanel.Children.Add(thistextr)
+            position += 1
+            thisSPanel.Children.Add(titleText)
+            thisSPanel.Children.Add(dateText)
             thisHPanel.Children.Add(thisSPanel)
         Next
 
@@ -282,6 +282,6 @@ Public Class ticker
     ''' feed escapes them twice.
     ''' </summary>
     Public Function cleanText(ByVal input As String) As String
-        Return input.Replace("&#39;", "'").Replace("&amp;", "&").Replace("&quot;", """").Replace("&lt;", Chr(60)).Replace("&gt;", Chr(62))
+        Return input.Replace("&#39;", "'").Replace("&amp;", "&").Replace("&quot;", """").Replace("&lt;", "<").Replace("&gt;", ">")
     End Function
 End Class
